@@ -1,0 +1,30 @@
+'------------------------------------------------------------------------------
+' The resources in Resources.resx (My.Resources).
+'------------------------------------------------------------------------------
+
+Namespace My.Resources
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    resourceMan = New Global.System.Resources.ResourceManager("reeldownloader.Resources", GetType(Resources).Assembly)
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The background image of Form1.
+        ''' </summary>
+        Friend ReadOnly Property reelbg3() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("reelbg3"), System.Drawing.Bitmap)
+            End Get
+        End Property
+    End Module
+End Namespace
