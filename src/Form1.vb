@@ -23,7 +23,7 @@ Public Class Form1
         procid = proc.Id
         FreeConsole()
         If AttachConsole(procid) Then
-            RichTextBox1.Text = "Aborting, Please wait..."
+            RichTextBox1.Invoke(Sub() RichTextBox1.Text = "Aborting, Please wait...")
             ' Makes this process ignore Ctrl+C while it shares the child's console, so the event
             ' below does not end the downloader's caller along with it.
             SetConsoleCtrlHandler(Nothing, True)
@@ -124,8 +124,8 @@ Public Class Form1
 
         Next
 
-        ' Turns off the cross-thread check so the BackgroundWorker can append output to
-        ' RichTextBox1 directly.
+        ' Turns off the cross-thread check so the BackgroundWorker can read the form's controls
+        ' directly. Its writes to RichTextBox1 go through Invoke.
         Control.CheckForIllegalCrossThreadCalls = False
         firsttext = RichTextBox1.Text
         LinkLabel1.LinkBehavior = LinkBehavior.NeverUnderline
@@ -494,7 +494,7 @@ Public Class Form1
             ' followed by an empty one in the box.
             Dim Line As String = Reader.ReadLine & Chr(13) & Chr(10)
             'add the line to the textbox
-            RichTextBox1.AppendText(Line & Chr(13) & Chr(10))
+            RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(Line & Chr(13) & Chr(10)))
             If debugmode = True Then
                 If fulldebug = True Then
                     My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\debug.txt", Line, True, Encoding.UTF8)
