@@ -114,6 +114,7 @@ Public Class DownloadTests
     Public Sub AbortStopsTheRunningDownload()
         Dim server As New Server()
         Media(server, "-c:v libx264 -c:a aac abort.mp4")
+        Dim target = Fresh("Video", "abort-abort.mp4")
         ' Failsafe mode, where youtube-dl reports its progress line by line, and the worker checks
         ' for an abort at each line.
         Dim form = Run(Go(server.Url & "slow/abort.mp4", Function(f) f.RadioButton1),
@@ -124,6 +125,7 @@ Public Class DownloadTests
         Assert.True(form.abortsuccess)
         Assert.Equal("Aborting, Please wait...", form.RichTextBox1.Text)
         Assert.Equal("", Execute("pgrep", "-f abort.mp4"))
+        Assert.False(File.Exists(target))
     End Sub
 
     <Fact>

@@ -32,6 +32,7 @@ Public Class FormTests
                 f.CheckBox2.Checked = True
                 Assert.False(f.CheckBox1.Checked)
                 Assert.Equal(1, settings.convertmp4)
+                Assert.Equal(0, settings.forcemp4)
                 f.CheckBox1.Checked = True
                 Assert.False(f.CheckBox2.Checked)
                 Assert.Equal(0, settings.convertmp4)
@@ -42,7 +43,7 @@ Public Class FormTests
                 Assert.Equal("1", settings.alwaysontop)
                 f.CheckBox6.Checked = True
                 Assert.Equal("1", settings.folderopen)
-            End Sub, Function(f) True)
+            End Sub, Function(f) True, forcemp4:=1)
     End Sub
 
     <Fact>

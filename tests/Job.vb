@@ -118,8 +118,9 @@ Public Class Server
                 Else
                     Dim data = IO.File.ReadAllBytes(file)
                     context.Response.ContentLength64 = data.Length
-                    For start = 0 To data.Length - 1 Step If(slow, 1000, data.Length)
-                        context.Response.OutputStream.Write(data, start, Math.Min(If(slow, 1000, data.Length), data.Length - start))
+                    Dim part = If(slow, 100, data.Length)
+                    For start = 0 To data.Length - 1 Step part
+                        context.Response.OutputStream.Write(data, start, Math.Min(part, data.Length - start))
                         If slow Then Thread.Sleep(100)
                     Next
                 End If
