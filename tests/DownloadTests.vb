@@ -73,7 +73,7 @@ Public Class DownloadTests
 
     <Fact>
     Public Sub TorrentFileLandsInFiles()
-        Dim server As New Server(Function(context) context.Request.Url.AbsolutePath = "/announce")
+        Dim server As New Server()
         Dim torrentfile = Torrent(server, "seeded.bin")
         Dim target = Fresh("Files", "seeded.bin")
         ' As the option's file dialog does on OK.
