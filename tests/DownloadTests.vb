@@ -93,8 +93,9 @@ Public Class DownloadTests
         Dim server As New Server(
             Function(context)
                 If context.Request.Url.AbsolutePath <> "/announce" Then Return False
-                Dim peer = Encoding.GetEncoding(28591).GetString({127, 0, 0, 1, CByte(port \ 256), CByte(port Mod 256)})
-                Dim answer = Encoding.GetEncoding(28591).GetBytes("d8:intervali60e5:peers6:" & peer & "e")
+                Dim latin = Encoding.GetEncoding(28591)
+                Dim peer = latin.GetString({127, 0, 0, 1, CByte(port \ 256), CByte(port Mod 256)})
+                Dim answer = latin.GetBytes("d8:intervali60e5:peers6:" & peer & "e")
                 context.Response.OutputStream.Write(answer, 0, answer.Length)
                 Return True
             End Function)
