@@ -250,9 +250,11 @@ Public Class Form1
             Exit Sub
         End If
         ' A value starting with "magnet" is sent to aria2c as a magnet link, whichever option is
-        ' selected.
+        ' selected. After a magnet job, any other value goes to the selected option again.
         If Strings.Left(TextBox1.Text.Trim(), 6) = "magnet" Then
             curopt = 5
+        ElseIf curopt = 5 Then
+            curopt = If(RadioButton2.Checked, 2, If(RadioButton3.Checked, 3, 1))
         End If
         ' For a torrent, joburl was already set from the file dialog. The text box only holds the
         ' loaded-file notice at that point.

@@ -99,13 +99,25 @@ Public Class DownloadTests
                 context.Response.OutputStream.Write(answer, 0, answer.Length)
                 Return True
             End Function)
+        Media(server, "-c:v libx264 -c:a aac after.mp4")
         Dim torrentfile = Torrent(server, "magnet.bin")
         Dim hash = Execute("aria2c", "-S " & torrentfile).Split({"Info Hash: "}, StringSplitOptions.None)(1).Substring(0, 40)
         Dim seeder = Process.Start(New ProcessStartInfo("aria2c", "-V --seed-ratio=0.0 --enable-dht=false --listen-port=" & port & " -d " & server.Folder & " " & torrentfile) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Try
             Dim target = Fresh("Files", "magnet.bin")
-            Run(Go("magnet:?xt=urn:btih:" & hash & "&tr=" & server.Url & "announce", Function(f) f.RadioButton2))
-            Assert.Equal(File.ReadAllBytes(Path.Combine(server.Folder, "magnet.bin")), File.ReadAllBytes(target))
+            Dim after = Fresh("Audio", "after-after.mp3")
+            ' Then a plain URL, with the same option still picked, goes to that option again.
+            Dim second = False
+            Run(Go("magnet:?xt=urn:btih:" & hash & "&tr=" & server.Url & "announce", Function(f) f.RadioButton2),
+                Function(f)
+                    If f.BackgroundWorker1.IsBusy Then Return False
+                    If second Then Return True
+                    Assert.Equal(File.ReadAllBytes(Path.Combine(server.Folder, "magnet.bin")), File.ReadAllBytes(target))
+                    second = True
+                    Go(server.Url & "after.mp4", Function(form) form.RadioButton2)(f)
+                    Return False
+                End Function)
+            Assert.True(File.Exists(after))
         Finally
             seeder.Kill()
         End Try
