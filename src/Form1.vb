@@ -490,6 +490,10 @@ Public Class Form1
         End If
 
         Dim Proc As Process = Process.Start(startInfo)
+        ' The error stream is read as it comes, so a full pipe never blocks the child, and its
+        ' warnings and errors are shown like its output.
+        AddHandler Proc.ErrorDataReceived, Sub(s, ev) If ev.Data IsNot Nothing Then RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(ev.Data & Chr(13) & Chr(10) & Chr(13) & Chr(10)))
+        Proc.BeginErrorReadLine()
         Dim Reader As System.IO.StreamReader = Proc.StandardOutput
         While Not Reader.EndOfStream
             ' CRLF is added here and again when the line is appended, so each output line is

@@ -25,6 +25,8 @@ Public Class DownloadTests
         Assert.True(File.Exists(target))
         ' aria2c downloads it, so youtube-dl reports no progress of its own.
         Assert.DoesNotContain("ETA", plain.Item2)
+        ' youtube-dl writes its errors to its error stream.
+        Assert.Contains("ERROR", Run(Go(server.Url & "missing.mp4", Function(f) f.RadioButton1)).Item2)
 
         target = Fresh("Video", "failsafe-failsafe.mp4")
         Assert.Contains("ETA", Run(Go(server.Url & "failsafe.mp4", Function(f) f.RadioButton1), failsafe:=1).Item2)
@@ -136,7 +138,9 @@ Public Class DownloadTests
                            Return f.abortsuccess
                        End Function, failsafe:=1).Item1
         Assert.True(form.abortsuccess)
-        Assert.Equal("Aborting, Please wait...", form.RichTextBox1.Text)
+        ' youtube-dl's error stream follows the notice.
+        Assert.StartsWith("Aborting, Please wait..." & vbCrLf, form.RichTextBox1.Text)
+        Assert.Contains("ERROR: Interrupted", form.RichTextBox1.Text)
         Assert.Equal("", Execute("pgrep", "-f abort.mp4"))
         Assert.False(File.Exists(target))
     End Sub
