@@ -592,8 +592,13 @@ Public Class Form1
         startInfo.FileName = Application.StartupPath & "\youtube-dl.exe"
         startInfo.Arguments = " -U"
         Proc.StartInfo = startInfo
-        Proc.Start()
-        Proc.WaitForExit()
+        ' Start throws when the elevation prompt is declined. The controls are given back all the
+        ' same.
+        Try
+            Proc.Start()
+            Proc.WaitForExit()
+        Catch ex As Exception
+        End Try
         ' lockcontrols does not handle Button2, so it is enabled again separately.
         Button2.Enabled = True
         lockcontrols(2)

@@ -74,6 +74,14 @@ Public Class FormTests
                     Assert.True(f.Button1.Enabled)
                     Assert.True(f.Button2.Enabled)
                     Assert.Equal("paste a URL", f.TextBox1.Text)
+                    ' A Start that fails, as when the elevation prompt is declined, gives them back too.
+                    File.Move(Application.StartupPath & "/youtube-dl.exe", folder & "/youtube-dl.exe")
+                    Try
+                        f.Button3.PerformClick()
+                    Finally
+                        File.Move(folder & "/youtube-dl.exe", Application.StartupPath & "/youtube-dl.exe")
+                    End Try
+                    Assert.True(f.Button1.Enabled)
                 End Sub, Function(f) True)
         Finally
             Environment.SetEnvironmentVariable("PATH", saved)
