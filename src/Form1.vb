@@ -655,8 +655,11 @@ Public Class Form1
 
     End Sub
     Private Sub RichTextBox1_LinkClicked(sender As Object, e As LinkClickedEventArgs) Handles RichTextBox1.LinkClicked
-        ' Opens clicked links in the default handler.
-        Process.Start(e.LinkText)
+        ' Opens clicked links in the default handler. A link that can't be opened is ignored.
+        Try
+            Process.Start(e.LinkText)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

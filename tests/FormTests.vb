@@ -23,6 +23,8 @@ Public Class FormTests
                 Assert.StartsWith("Failsafe mode:", f.RichTextBox1.Text)
                 Raise(f.Label1, "OnClick", EventArgs.Empty)
                 Assert.Equal(f.firsttext, f.RichTextBox1.Text)
+                ' A link that can't be opened leaves the program running.
+                Raise(f.RichTextBox1, "OnLinkClicked", New LinkClickedEventArgs("http://127.0.0.1/"))
             End Sub, Function(f) True)
     End Sub
 
