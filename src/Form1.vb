@@ -520,9 +520,10 @@ Public Class Form1
             End If
         End While
         ' After an abort, StopProgram has already waited for and closed the process, so it is not
-        ' waited on a second time.
+        ' waited on or closed a second time.
         If abortsuccess = False Then
             Proc.WaitForExit()
+            Proc.Close()
         End If
 
     End Sub
@@ -708,6 +709,10 @@ Public Class Form1
         If abortsuccess = True Then
             cleanup(True)
         Else
+            ' A downloader that could not be started is reported before the form is reset.
+            If e.Error IsNot Nothing Then
+                MessageBox.Show(e.Error.Message, "Couldn't Start Download", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             cleanup()
         End If
     End Sub
