@@ -1,11 +1,7 @@
 Imports System
 Imports System.Runtime.InteropServices
-Imports System.Net.WebRequestMethods
-Imports File = System.IO.File
 Imports IO = System.IO
-Imports Timer = System.Windows.Forms
 Imports System.Text
-Imports Microsoft.Win32
 
 Public Class Form1
 
@@ -51,10 +47,10 @@ Public Class Form1
         ' runs.
         If isbusy = False Then
             Try
-                Timer.Application.Exit()
+                Application.Exit()
             Catch ex As Exception
                 MessageBox.Show("OK, I admit that thing happened because of my laziness and will fix it in a next release," & Chr(13) & Chr(10) & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & Chr(13) & Chr(10) & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Timer.Application.Exit()
+                Application.Exit()
             End Try
         End If
     End Sub
@@ -532,10 +528,10 @@ Public Class Form1
 
         If dontshow = True Then
             Try
-                Timer.Application.Restart()
+                Application.Restart()
             Catch ex As Exception
                 MessageBox.Show("OK, I admit that thing happened because of my laziness And will fix it in a next release," & Chr(13) & Chr(10) & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & Chr(13) & Chr(10) & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Timer.Application.Restart()
+                Application.Restart()
             End Try
         Else
             Try
