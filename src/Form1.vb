@@ -233,7 +233,7 @@ Public Class Form1
             IO.Directory.CreateDirectory(dirr)
         End If
     End Sub
-    Function Aq(ByVal input As String)
+    Function AddQuotes(ByVal input As String)
         ' Wraps the value in double quotes and turns any quote inside it into %22, so it cannot
         ' end the argument early. For example a"b becomes "a%22b".
         Return Chr(34) & input.Replace(Chr(34), "%22") & Chr(34)
@@ -255,7 +255,7 @@ Public Class Form1
         ' For a torrent, joburl was already set from the file dialog. The text box only holds the
         ' loaded-file notice at that point.
         If curopt <> 4 Then
-            joburl = Aq(TextBox1.Text.Trim())
+            joburl = AddQuotes(TextBox1.Text.Trim())
         End If
         lockcontrols(1)
         isbusy = True
@@ -391,7 +391,7 @@ Public Class Form1
             ofd.Filter = "Torrent Files|*.torrent"
             ' Cancelling the dialog falls back to the video option.
             If ofd.ShowDialog() = DialogResult.OK Then
-                joburl = Aq(ofd.FileName)
+                joburl = AddQuotes(ofd.FileName)
                 TextBox1.Text = "Torrent File Loaded, click ""GO"" to start."
             Else
                 RadioButton1.Checked = True

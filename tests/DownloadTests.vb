@@ -81,7 +81,7 @@ Public Class DownloadTests
         ' As the option's file dialog does on OK.
         Run(Sub(f)
                 f.curopt = 4
-                f.joburl = f.Aq(torrentfile)
+                f.joburl = f.AddQuotes(torrentfile)
                 f.TextBox1.Text = "Torrent File Loaded, click ""GO"" to start."
                 f.Button1.PerformClick()
             End Sub)

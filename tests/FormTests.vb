@@ -91,7 +91,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub AqQuotesTheValue()
-        Assert.Equal("""a%22b""", New reeldownloader.Form1().Aq("a""b"))
+    Public Sub AddQuotesEscapesQuotesInside()
+        Assert.Equal("""a%22b""", New reeldownloader.Form1().AddQuotes("a""b"))
     End Sub
 End Class
