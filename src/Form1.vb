@@ -15,10 +15,8 @@ Public Class Form1
     ''' attached.
     ''' </summary>
     Public Sub StopProgram(ByVal proc As Process)
-        Dim procid As Integer
-        procid = proc.Id
         FreeConsole()
-        If AttachConsole(procid) Then
+        If AttachConsole(proc.Id) Then
             RichTextBox1.Invoke(Sub() RichTextBox1.Text = "Aborting, Please wait...")
             ' Makes this process ignore Ctrl+C while it shares the child's console, so the event
             ' below does not end the downloader's caller along with it.
@@ -72,13 +70,8 @@ Public Class Form1
     ''' pixels right.
     ''' </summary>
     Private Sub Form1_MouseMove(sender As Object, e As MouseEventArgs) Handles MyBase.MouseMove
-        Dim tp As Point
         If IsFormBeingDragged Then
-            tp = New Point()
-            tp.X = Me.Location.X + (e.X - MouseDownX)
-            tp.Y = Me.Location.Y + (e.Y - MouseDownY)
-            Me.Location = tp
-            tp = Nothing
+            Me.Location = New Point(Me.Location.X + (e.X - MouseDownX), Me.Location.Y + (e.Y - MouseDownY))
             ' Only positive positions are saved, because Load treats 0 or less as unset and docks
             ' the form to the bottom right.
             If Me.Left > 0 Then
