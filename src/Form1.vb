@@ -47,7 +47,7 @@ Public Class Form1
             Try
                 Application.Exit()
             Catch ex As Exception
-                MessageBox.Show("OK, I admit that thing happened because of my laziness and will fix it in a next release," & Chr(13) & Chr(10) & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & Chr(13) & Chr(10) & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("OK, I admit that thing happened because of my laziness and will fix it in a next release," & vbCrLf & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & vbCrLf & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Application.Exit()
             End Try
         End If
@@ -229,7 +229,7 @@ Public Class Form1
     Function AddQuotes(ByVal input As String)
         ' Wraps the value in double quotes and turns any quote inside it into %22, so it cannot
         ' end the argument early. For example a"b becomes "a%22b".
-        Return Chr(34) & input.Replace(Chr(34), "%22") & Chr(34)
+        Return ControlChars.Quote & input.Replace(ControlChars.Quote, "%22") & ControlChars.Quote
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -252,7 +252,7 @@ Public Class Form1
         End If
         lockcontrols(1)
         isbusy = True
-        RichTextBox1.Text = "Starting, hang on!" & Chr(13) & Chr(10)
+        RichTextBox1.Text = "Starting, hang on!" & vbCrLf
         doit()
     End Sub
 
@@ -400,7 +400,7 @@ Public Class Form1
         Dim aria2c As String = Application.StartupPath & "\aria2c.exe"
         ' The trailing quote closes the one opened before the folder path in each -o option,
         ' giving -o "...\Video\%(title)s-%(id)s.%(ext)s".
-        Dim filen As String = "%(title)s-%(id)s.%(ext)s" & Chr(34)
+        Dim filen As String = "%(title)s-%(id)s.%(ext)s" & ControlChars.Quote
 
         startInfo.UseShellExecute = False
         startInfo.RedirectStandardInput = True
@@ -411,7 +411,7 @@ Public Class Form1
 
         ' Makes youtube-dl hand the download to aria2c with 16 connections and 1M pieces. The
         ' trailing space is needed because joburl is appended right after it.
-        Dim fixcom As String = "--external-downloader aria2c --external-downloader-args " & Chr(34) & "-x 16 -s 16 -k 1M --always-resume=false --allow-overwrite=true --continue --file-allocation=none " & Chr(34) & " "
+        Dim fixcom As String = "--external-downloader aria2c --external-downloader-args " & ControlChars.Quote & "-x 16 -s 16 -k 1M --always-resume=false --allow-overwrite=true --continue --file-allocation=none " & ControlChars.Quote & " "
 
         'code for failsafe mode here:
         If failsafe = True Then
@@ -426,17 +426,17 @@ Public Class Form1
                 'download only mp4!
                 startInfo.FileName = youtubedl
 
-                startInfo.Arguments = "-o " & Chr(34) & video & "\" & filen & " -f " & Chr(34) & "bestvideo[ext=mp4]+bestaudio[ext=m4a]" & Chr(34) & "  " & fixcom & joburl
+                startInfo.Arguments = "-o " & ControlChars.Quote & video & "\" & filen & " -f " & ControlChars.Quote & "bestvideo[ext=mp4]+bestaudio[ext=m4a]" & ControlChars.Quote & "  " & fixcom & joburl
 
             ElseIf CheckBox2.Checked = True Then
                 'download any (higher quality first!) then CONVERT to mp4 (SLOOOOOWWWW!)
                 startInfo.FileName = youtubedl
-                startInfo.Arguments = "-o " & Chr(34) & video & "\" & filen & " --recode-video mp4 " & fixcom & joburl
+                startInfo.Arguments = "-o " & ControlChars.Quote & video & "\" & filen & " --recode-video mp4 " & fixcom & joburl
 
             Else
                 'just download any (best big chunks) video!
                 startInfo.FileName = youtubedl
-                startInfo.Arguments = "-o " & Chr(34) & video & "\" & filen & "  " & fixcom & joburl
+                startInfo.Arguments = "-o " & ControlChars.Quote & video & "\" & filen & "  " & fixcom & joburl
 
 
                 'END: video
@@ -446,7 +446,7 @@ Public Class Form1
             openwhat = audio
             'youtube-dl audio
             startInfo.FileName = youtubedl
-            startInfo.Arguments = "-o " & Chr(34) & audio & "\" & filen & "  --extract-audio --audio-format mp3 " & fixcom & joburl
+            startInfo.Arguments = "-o " & ControlChars.Quote & audio & "\" & filen & "  --extract-audio --audio-format mp3 " & fixcom & joburl
             'END: youtube-dl audio
 
         ElseIf curopt = 5 Then
@@ -455,41 +455,41 @@ Public Class Form1
             startInfo.FileName = aria2c
             ' --seed-time=0 makes aria2c exit once the data is complete instead of staying on to
             ' seed.
-            startInfo.Arguments = "-x 4 -s 4 -k 10M --continue --allow-overwrite=true --file-allocation=none --seed-time=0 --dir=" & Chr(34) & files & Chr(34) & " " & joburl
+            startInfo.Arguments = "-x 4 -s 4 -k 10M --continue --allow-overwrite=true --file-allocation=none --seed-time=0 --dir=" & ControlChars.Quote & files & ControlChars.Quote & " " & joburl
             'END: aria2c magnet
 
         ElseIf curopt = 4 Then
             openwhat = files
             'aria2c torrent file
             startInfo.FileName = aria2c
-            startInfo.Arguments = "-x 4 -s 4 -k 10M --continue --allow-overwrite=true --file-allocation=none --seed-time=0 --dir=" & Chr(34) & files & Chr(34) & " " & joburl
+            startInfo.Arguments = "-x 4 -s 4 -k 10M --continue --allow-overwrite=true --file-allocation=none --seed-time=0 --dir=" & ControlChars.Quote & files & ControlChars.Quote & " " & joburl
             'END: aria2c torrent file
 
         ElseIf curopt = 3 Then
             openwhat = files
             'aria2c normal file download
             startInfo.FileName = aria2c
-            startInfo.Arguments = "-x 4 -s 4 -k 10M --always-resume=false --allow-overwrite=true --continue --file-allocation=none --dir=" & Chr(34) & files & Chr(34) & " " & joburl
+            startInfo.Arguments = "-x 4 -s 4 -k 10M --always-resume=false --allow-overwrite=true --continue --file-allocation=none --dir=" & ControlChars.Quote & files & ControlChars.Quote & " " & joburl
             'END: aria2c normal file download
 
         End If
         ' The debug log is appended to debug.txt beside the executable.
         If debugmode = True Then
-            My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\debug.txt", Chr(13) & Chr(10) & Date.Now.ToString("yyyy/MM/dd HH:mm:ss") & Chr(13) & Chr(10) & "URL:" & joburl & Chr(13) & Chr(10) & "executable:" & startInfo.FileName & Chr(13) & Chr(10) & "args:" & startInfo.Arguments & Chr(13) & Chr(10), True, Encoding.UTF8)
+            My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\debug.txt", vbCrLf & Date.Now.ToString("yyyy/MM/dd HH:mm:ss") & vbCrLf & "URL:" & joburl & vbCrLf & "executable:" & startInfo.FileName & vbCrLf & "args:" & startInfo.Arguments & vbCrLf, True, Encoding.UTF8)
         End If
 
         Dim Proc As Process = Process.Start(startInfo)
         ' The error stream is read as it comes, so a full pipe never blocks the child, and its
         ' warnings and errors are shown like its output.
-        AddHandler Proc.ErrorDataReceived, Sub(s, ev) If ev.Data IsNot Nothing Then RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(ev.Data & Chr(13) & Chr(10) & Chr(13) & Chr(10)))
+        AddHandler Proc.ErrorDataReceived, Sub(s, ev) If ev.Data IsNot Nothing Then RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(ev.Data & vbCrLf & vbCrLf))
         Proc.BeginErrorReadLine()
         Dim Reader As System.IO.StreamReader = Proc.StandardOutput
         While Not Reader.EndOfStream
             ' CRLF is added here and again when the line is appended, so each output line is
             ' followed by an empty one in the box.
-            Dim Line As String = Reader.ReadLine & Chr(13) & Chr(10)
+            Dim Line As String = Reader.ReadLine & vbCrLf
             'add the line to the textbox
-            RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(Line & Chr(13) & Chr(10)))
+            RichTextBox1.Invoke(Sub() RichTextBox1.AppendText(Line & vbCrLf))
             If debugmode = True Then
                 If fulldebug = True Then
                     My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\debug.txt", Line, True, Encoding.UTF8)
@@ -523,7 +523,7 @@ Public Class Form1
             Try
                 Application.Restart()
             Catch ex As Exception
-                MessageBox.Show("OK, I admit that thing happened because of my laziness And will fix it in a next release," & Chr(13) & Chr(10) & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & Chr(13) & Chr(10) & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("OK, I admit that thing happened because of my laziness And will fix it in a next release," & vbCrLf & "but right now, while you're reading this message we're just buying enough time for some working processes to die in background," & vbCrLf & "I think it's OK to click OK now!", "Couldn't Kill Process | Need Time", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Application.Restart()
             End Try
         Else
@@ -621,16 +621,16 @@ Public Class Form1
         End If
     End Sub
     Private Sub Label1_Click(sender As Object, e As EventArgs) Handles Label1.Click
-        Dim warn As String = "Failsafe mode:" & Chr(13) & Chr(10) & "as of March 2018, There's an unsolved youtube-dl bug;" & Chr(13) &
-        Chr(10) & "during a download session, where external downloader (Aria2c) couldn't be used (therefore youtube-dl downloaded file on its own) " & Chr(13) &
-        Chr(10) & "in such cases youtube-dl will fail cleaning parameters of external downloader before forwarding downloaded parts to ffmpeg to merge. " & Chr(13) &
-        Chr(10) & "then ffmpeg will throw an error and this causes download process to end prematurely. " & Chr(13) & Chr(10) & "For more details about that bug: " & Chr(13) & Chr(10) & "https://github.com/rg3/youtube-dl/issues/10784" & Chr(13) & Chr(10) &
-        "Besides that, there're also other times where youtube-dl and Aria2 wouldn't play nice, like TS videos sliced in many parts etc." & Chr(13) & Chr(10) &
-        "So failsafe mode disables external downloader usage in tube (video | audio) downloading and leaves youtube-dl alone." & Chr(13) & Chr(10) &
-        "Generally, in Failsafe mode, it's expected that your download speeds will slow down as Aria2's chunked download and multi-connection features won't be there. " & Chr(13) & Chr(10) &
-        "But at least, hopefully you'll have that thing downloaded." & Chr(13) & Chr(10) &
-        "There's also another situation where Failsafe mode can be handy;" & Chr(13) & Chr(10) &
-        "As external downloader instructed to chop files into 1MB parts; makes downloads longer to complete on small files, while in Failsafe mode they will be downloaded a lot faster." & Chr(13) & Chr(10) &
+        Dim warn As String = "Failsafe mode:" & vbCrLf & "as of March 2018, There's an unsolved youtube-dl bug;" & vbCrLf &
+        "during a download session, where external downloader (Aria2c) couldn't be used (therefore youtube-dl downloaded file on its own) " & vbCrLf &
+        "in such cases youtube-dl will fail cleaning parameters of external downloader before forwarding downloaded parts to ffmpeg to merge. " & vbCrLf &
+        "then ffmpeg will throw an error and this causes download process to end prematurely. " & vbCrLf & "For more details about that bug: " & vbCrLf & "https://github.com/rg3/youtube-dl/issues/10784" & vbCrLf &
+        "Besides that, there're also other times where youtube-dl and Aria2 wouldn't play nice, like TS videos sliced in many parts etc." & vbCrLf &
+        "So failsafe mode disables external downloader usage in tube (video | audio) downloading and leaves youtube-dl alone." & vbCrLf &
+        "Generally, in Failsafe mode, it's expected that your download speeds will slow down as Aria2's chunked download and multi-connection features won't be there. " & vbCrLf &
+        "But at least, hopefully you'll have that thing downloaded." & vbCrLf &
+        "There's also another situation where Failsafe mode can be handy;" & vbCrLf &
+        "As external downloader instructed to chop files into 1MB parts; makes downloads longer to complete on small files, while in Failsafe mode they will be downloaded a lot faster." & vbCrLf &
         "TL;DR: if tube dl isn't working or super slow, try with failsafe mode on."
 
         ' Toggles between the failsafe explanation and the starting text. Any other text, such as
