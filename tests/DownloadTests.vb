@@ -41,7 +41,7 @@ Public Class DownloadTests
 
         target = Fresh("Video", "forced-forced.mp4")
         Run(Go(server.Url & "forced.mpd", Function(f) f.RadioButton1), forcemp4:=1)
-        Assert.Contains("aac", Execute("ffprobe", "-v error -show_entries stream=codec_name " & Chr(34) & target & Chr(34)))
+        Assert.Contains("aac", Execute("ffprobe", "-v error -show_entries stream=codec_name " & ControlChars.Quote & target & ControlChars.Quote))
     End Sub
 
     <Fact>
@@ -50,7 +50,7 @@ Public Class DownloadTests
         Media(server, "-c:v libx264 -c:a aac audio.mp4")
         Dim target = Fresh("Audio", "audio-audio.mp3")
         Run(Go(server.Url & "audio.mp4", Function(f) f.RadioButton2))
-        Assert.Contains("mp3", Execute("ffprobe", "-v error -show_entries stream=codec_name " & Chr(34) & target & Chr(34)))
+        Assert.Contains("mp3", Execute("ffprobe", "-v error -show_entries stream=codec_name " & ControlChars.Quote & target & ControlChars.Quote))
     End Sub
 
     <Fact>
